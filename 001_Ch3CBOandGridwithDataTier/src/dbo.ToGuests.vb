@@ -29,6 +29,7 @@ Public Class ToGuests
     Friend WithEvents SqlUpdateCommand1 As System.Data.SqlClient.SqlCommand
     Friend WithEvents SqlDeleteCommand1 As System.Data.SqlClient.SqlCommand
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Dim configurationAppSettings As System.Configuration.AppSettingsReader = New System.Configuration.AppSettingsReader
         Me.conTheGuests = New System.Data.SqlClient.SqlConnection
         Me.daState = New System.Data.SqlClient.SqlDataAdapter
         Me.SqlSelectCommand1 = New System.Data.SqlClient.SqlCommand
@@ -46,9 +47,7 @@ Public Class ToGuests
         '
         'conTheGuests
         '
-        Me.conTheGuests.ConnectionString = "workstation id=dbhost.example;packet size=4096;integrated security=SSPI;data source=dbhost.example" & _
-        ";attachdbfilename=""C:\Program Files\Microsoft SQL Server\MSSQL\Data\Cottages.mdf"";per" & _
-        "sist security info=False;initial catalog=Cottages"
+        Me.conTheGuests.ConnectionString = CType(configurationAppSettings.GetValue("conTheGuests.ConnectionString", GetType(System.String)), String)
         '
         'daState
         '

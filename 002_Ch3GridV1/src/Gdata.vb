@@ -52,6 +52,7 @@ Public Class Gdata
     Friend WithEvents daGuests As System.Data.SqlClient.SqlDataAdapter
     Friend WithEvents dsGuests1 As Ch3_Grid_V1.dsGuests
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Dim configurationAppSettings As System.Configuration.AppSettingsReader = New System.Configuration.AppSettingsReader
         Me.SqlSelectCommand1 = New System.Data.SqlClient.SqlCommand
         Me.SqlInsertCommand1 = New System.Data.SqlClient.SqlCommand
         Me.SqlUpdateCommand1 = New System.Data.SqlClient.SqlCommand
@@ -151,9 +152,7 @@ Public Class Gdata
         '
         'conGuests
         '
-        Me.conGuests.ConnectionString = "workstation id=dbhost.example;packet size=4096;integrated security=SSPI;data source=dbhost.example" & _
-        ";attachdbfilename=""C:\Program Files\Microsoft SQL Server\MSSQL\Data\Cottages.mdf"";p" & _
-        "ersist security info=False;initial catalog=Cottages"
+        Me.conGuests.ConnectionString = CType(configurationAppSettings.GetValue("conGuests.ConnectionString", GetType(System.String)), String)
         '
         'daGuests
         '
