@@ -15,8 +15,8 @@ Public Class StandInFixture
         Dim dir As String = AppDomain.CurrentDomain.BaseDirectory
         file = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "Cottages-" & port & ".db")
         System.IO.File.Delete(file)
-        'The settings file that App.config names, read when the components first ask for a setting.
         connectionString = "Data Source=127.0.0.1," & port & ";Initial Catalog=Cottages;User ID=cottages;Password=cottages"
+        'The settings file that App.config names, read when the components first ask for a setting.
         System.IO.File.WriteAllText(System.IO.Path.Combine(dir, "StandIn.config"), "<appSettings>" & _
             "<add key=""conTheGuests.ConnectionString"" value=""" & connectionString & """ />" & _
             "<add key=""conGuests.ConnectionString"" value=""" & connectionString & """ />" & _

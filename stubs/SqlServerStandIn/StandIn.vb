@@ -145,6 +145,7 @@ Public Module StandIn
         Dim w As New BinaryWriter(New MemoryStream)
         Dim statements As ArrayList = SplitStatements(sql)
         Dim failed As Boolean = False
+        Dim doneToken As Integer = If(rpc, &HFF, &HFD) 'DONEINPROC inside an RPC, else DONE
         SyncLock db
             For i As Integer = 0 To statements.Count - 1
                 Dim more As Integer = If(rpc Or i < statements.Count - 1, 1, 0)
@@ -155,15 +156,15 @@ Public Module StandIn
                 Try
                     Using r As SqliteDataReader = cmd.ExecuteReader()
                         If r.FieldCount > 0 Then
-                            WriteRows(w, r, rpc, more)
+                            WriteRows(w, r, doneToken, more)
                         Else
                             Dim curcmd As Integer = Array.IndexOf(New String() {"INSERT", "DELETE", "UPDATE"}, statements(i).Split(" "c)(0).ToUpperInvariant())
-                            Done(w, If(rpc, &HFF, &HFD), &H10 Or more, If(curcmd < 0, 0, &HC3 + curcmd), r.RecordsAffected)
+                            Done(w, doneToken, &H10 Or more, If(curcmd < 0, 0, &HC3 + curcmd), r.RecordsAffected)
                         End If
                     End Using
                 Catch ex As SqliteException
                     WriteError(w, ex.Message)
-                    Done(w, If(rpc, &HFF, &HFD), 2 Or If(rpc, 1, 0), 0, 0)
+                    Done(w, doneToken, 2 Or If(rpc, 1, 0), 0, 0)
                     failed = True
                     Exit For
                 End Try
@@ -176,7 +177,7 @@ Public Module StandIn
         Return CType(w.BaseStream, MemoryStream).ToArray()
     End Function
 
-    Private Sub WriteRows(ByVal w As BinaryWriter, ByVal r As SqliteDataReader, ByVal rpc As Boolean, ByVal more As Integer)
+    Private Sub WriteRows(ByVal w As BinaryWriter, ByVal r As SqliteDataReader, ByVal doneToken As Integer, ByVal more As Integer)
         w.Write(CByte(&H81)) 'COLMETADATA: every column NVARCHAR(4000), nullable
         w.Write(CShort(r.FieldCount))
         For c As Integer = 0 To r.FieldCount - 1
@@ -201,7 +202,7 @@ Public Module StandIn
             Next
             rows += 1
         End While
-        Done(w, If(rpc, &HFF, &HFD), &H10 Or more, &HC1, rows)
+        Done(w, doneToken, &H10 Or more, &HC1, rows)
     End Sub
 
     'The text cut at each semicolon outside quotes and brackets.
