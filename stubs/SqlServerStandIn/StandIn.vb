@@ -212,7 +212,8 @@ Public Module StandIn
         Dim start As Integer = 0
         For i As Integer = 0 To sql.Length
             If i = sql.Length OrElse (closer = Nothing And sql(i) = ";"c) Then
-                If sql.Substring(start, i - start).Trim() <> "" Then result.Add(sql.Substring(start, i - start).Trim())
+                Dim statement As String = sql.Substring(start, i - start).Trim()
+                If statement <> "" Then result.Add(statement)
                 start = i + 1
             ElseIf closer <> Nothing Then
                 If sql(i) = closer Then closer = Nothing
